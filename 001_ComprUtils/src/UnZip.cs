@@ -90,7 +90,7 @@ namespace ComprUtils
             _totalFilesInZip = GetListFromPack().Count;
             _iCount = 0;
             // Report Progress
-            _fze.ProcessFile = new ICSharpCode.SharpZipLib.Core.ProcessFileDelegate(ProcessFile);
+            _fze.ProcessFile = new ICSharpCode.SharpZipLib.Core.ProcessFileHandler(ProcessFile);
 
             // An empty filter string is passed through to FastZip as the file filter.
             _fz.ExtractZip(_zipFilename, _targetDir, "");
