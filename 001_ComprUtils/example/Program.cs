@@ -1,5 +1,4 @@
 using System;
-using System.Threading;
 using ComprUtils;
 
 namespace ComprUtils.Example
@@ -23,13 +22,12 @@ namespace ComprUtils.Example
             foreach (string name in unpack.GetListFromPack())
                 Console.WriteLine(name);
 
+            // Called directly rather than through RunWorkerAsync, the worker reports its progress
+            // on this thread, in order.
             var worker = (System.ComponentModel.BackgroundWorker)unpack;
-            var done = new ManualResetEvent(false);
             worker.WorkerReportsProgress = true;
             worker.ProgressChanged += (s, e) => Console.WriteLine("{0,3}% {1}", e.ProgressPercentage, e.UserState);
-            worker.RunWorkerCompleted += (s, e) => done.Set();
-            worker.RunWorkerAsync();
-            done.WaitOne();
+            unpack.ExtractPack();
             return 0;
         }
     }
