@@ -646,17 +646,16 @@ namespace ComprUtils
             List<string> listFilesInPackage = new List<string>();
 
             // Extract List with filenames from archive.
+            _uRAR.ArcName = PackFilename;
             _uRAR.OpenMode = RarOpenMode.RAR_OM_LIST;
-            // The open uses _uRAR.ArcName, which is set only in ExtractPack, so a direct call
-            // needs that set first.
             lHandle = UnRarInterop.RAROpenArchiveEx(ref _uRAR);
 
-            // As in the console test, the name from the last failed read is also added, so the
-            // count is one more than the files.
+            // Only a read that succeeded adds its name; the read that ends the loop adds none.
             while (iStatus == 0)
             {
                 iStatus = UnRarInterop.RARReadHeaderEx(lHandle, ref _uHeader);
-                listFilesInPackage.Add(_uHeader.FileName);
+                if (iStatus == 0)
+                    listFilesInPackage.Add(_uHeader.FileName);
 
                 Console.WriteLine(_uHeader.FileName);
                 iStatus2 = UnRarInterop.RARProcessFile(lHandle, RarOperations.RAR_OP_TEST, _targetDir, null);
