@@ -67,7 +67,7 @@ Public Class Form1
         If bgUnpackMassive.IsBusy Then
             bgUnpackMassive.CancelAsync()
         Else
-            bgUnpackMassive.RunWorkerAsync()
+            bgUnpackMassive.RunWorkerAsync(bgUnpackMassive)
         End If
         ' IsBusy is already True when RunWorkerAsync returns, so the busy state shows at once.
         adjustInterface()
@@ -98,7 +98,7 @@ Public Class Form1
     End Sub
 
 
-    Private Sub bg_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub bg_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgUnpackMassive.DoWork
         Dim bgWorker As System.ComponentModel.BackgroundWorker = sender
         Dim m As MassiveUncompress = e.Argument
 
@@ -220,9 +220,8 @@ Public Class MassiveUncompress
             zp.TargetDir = TargetDir
             zp.PackFilename = file
             zp.ExtractPack()
-            ' Example with 3 archives: the values are 0, 33 and 67. The last archive reports
-            ' (Count-1)/Count, never 100.
-            Dim prg As Integer = Convert.ToInt32(i * 100 / _packList.Count)
+            ' The share of archives done: with 3 archives the values are 33, 67 and 100.
+            Dim prg As Integer = Convert.ToInt32((i + 1) * 100 / _packList.Count)
             ReportProgress(prg, file)
         Next i
         MyBase.OnDoWork(e)

@@ -10,14 +10,14 @@ Public Class Form1Tests
 
         Dim first As New MassiveUnzip.Form1()
         first.Show()
-        first.Controls("TextBox1").Text = source
-        first.Controls("TextBox2").Text = target
+        first.TextBox1.Text = source
+        first.TextBox2.Text = target
         first.Close()
 
         Dim second As New MassiveUnzip.Form1()
         second.Show()
-        Assert.Equal(source, second.Controls("TextBox1").Text)
-        Assert.Equal(target, second.Controls("TextBox2").Text)
+        Assert.Equal(source, second.TextBox1.Text)
+        Assert.Equal(target, second.TextBox2.Text)
         second.Close()
     End Sub
 
