@@ -62,6 +62,7 @@ Public Class UnpackRunTests
         Assert.True(Directory.Exists(Path.Combine(_target, "sub")))
         Assert.Contains("100 " & Path.Combine(_source, "sub", "pack.rar"), progress)
         Assert.Equal("Unpack files", form.btnUnzip.Text)
+        Assert.True(File.Exists(Path.Combine(_source, "pack.zip")), "the dialog was not confirmed, so nothing is deleted")
         form.Close()
     End Sub
 
