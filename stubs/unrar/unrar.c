@@ -97,12 +97,7 @@ int RARReadHeaderEx(struct rar_handle *h, struct RARHeaderDataEx *header)
         h->entry = NULL;
         return ERAR_BAD_ARCHIVE;
     }
-    int64_t size = archive_entry_size(h->entry);
-    header->FileName = strdup(archive_entry_pathname(h->entry));
-    header->UnpSize = (unsigned int)size;
-    header->UnpSizeHigh = (unsigned int)(size >> 32);
-    header->Flags = (archive_entry_filetype(h->entry) == AE_IFDIR ? 0xE0 : 0)
-                    | (archive_entry_is_data_encrypted(h->entry) ? 0x04 : 0);
+    header->FileName = strdup(archive_entry_pathname(h->entry)); /* the one field UnRar reads */
     return 0;
 }
 
