@@ -59,14 +59,14 @@ Public Class Form1
 
     Private Sub btnUnzip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnzip.Click
 
-        bgUnpackMassive.SourceDir = TextBox1.Text
-        bgUnpackMassive.TargetDir = TextBox2.Text
-
         ' The same button starts the run and cancels it. After CancelAsync, IsBusy stays True
-        ' until RunWorkerCompleted, which calls adjustInterface again.
+        ' until RunWorkerCompleted, which calls adjustInterface again. The folders are taken only
+        ' when a run starts, so edits during a run do not reach it.
         If bgUnpackMassive.IsBusy Then
             bgUnpackMassive.CancelAsync()
         Else
+            bgUnpackMassive.SourceDir = TextBox1.Text
+            bgUnpackMassive.TargetDir = TextBox2.Text
             bgUnpackMassive.RunWorkerAsync(bgUnpackMassive)
         End If
         ' IsBusy is already True when RunWorkerAsync returns, so the busy state shows at once.
@@ -78,12 +78,15 @@ Public Class Form1
 
         If stel Then
 
-            _wc = New WaitCursor(Me)
+            If _wc Is Nothing Then
+                _wc = New WaitCursor(Me)
+            End If
 
         Else
 
             If Not _wc Is Nothing Then
                 _wc.Dispose()
+                _wc = Nothing
             End If
         End If
         tsPB1.Visible = stel
@@ -108,6 +111,12 @@ Public Class Form1
 
     Private Sub bgUnpackMassive_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgUnpackMassive.RunWorkerCompleted
         Dim deli As DialogDeleteItems
+        ' A run that failed may have extracted nothing, so its archives are not offered for deletion.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, "Massive Unzip", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            adjustInterface()
+            Return
+        End If
         ' The archive dialog still appears after a cancel and lists whatever PackList holds.
         If e.Cancelled Then
             MessageBox.Show("Work was cancelled by user", "Massive Unzip", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -122,6 +131,7 @@ Public Class Form1
                 bgUnpackMassive.DeleteAllInDir()
             End If
         End If
+        deli.Dispose()
 
         adjustInterface()
     End Sub
@@ -210,11 +220,17 @@ Public Class MassiveUncompress
     End Sub
 
     ''' <summary>
-    ''' Rebuilds PackList, extracts each archive in turn, then raises DoWork for any handlers.
+    ''' Rebuilds PackList, extracts each archive in turn, then raises DoWork for any handlers. A
+    ''' cancel ends it before the next archive, and DoWork is not raised.
     ''' </summary>
     Protected Overrides Sub OnDoWork(ByVal e As System.ComponentModel.DoWorkEventArgs)
         FindAllInDir()
         For i As Integer = 0 To _packList.Count - 1
+            ' Cancellation is checked before each archive, as the folder walk does per file.
+            If Me.CancellationPending Then
+                e.Cancel = True
+                Return
+            End If
             Dim file As String = _packList(i)
             Dim zp As ComprUtils.IUnpack = GetUnPack(file)
             zp.TargetDir = TargetDir

@@ -20,30 +20,62 @@ Public Class UnpackRunTests
     End Sub
 
     ''' <summary>
-    ''' Clicks "Unpack files" on a shown Form1 (a second click cancels the run), answers the
-    ''' dialogs that end the run with Cancel, and hands back how the run ended.
+    ''' Clicks "Unpack files" on a shown Form1 (with cancelFrom, types that source folder and clicks
+    ''' again to cancel the run), answers the dialogs that end the run, a tick after each is up, with
+    ''' Cancel (or, with confirmDelete, ticks the delete box and answers OK), and hands back how the
+    ''' run ended.
     ''' </summary>
-    Private Function RunWithButton(ByVal form As Form1, ByVal cancel As Boolean) As RunWorkerCompletedEventArgs
+    Private Function RunWithButton(ByVal form As Form1, ByVal cancelFrom As String, Optional ByVal confirmDelete As Boolean = False) As RunWorkerCompletedEventArgs
         Dim ended As RunWorkerCompletedEventArgs = Nothing
         AddHandler form.bgUnpackMassive.RunWorkerCompleted, Sub(s, e) ended = e
         Dim closer As New Timer With {.Interval = 50}
+        Dim seen As New List(Of Form)
         AddHandler closer.Tick, Sub()
                                     For Each other As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
-                                        other.Close()
+                                        If Not seen.Contains(other) Then
+                                            seen.Add(other) ' answered on the next tick, once it is fully up
+                                        ElseIf confirmDelete AndAlso TypeOf other Is DialogDeleteItems Then
+                                            CType(other, DialogDeleteItems).CheckBox1.Checked = True
+                                            other.DialogResult = DialogResult.OK
+                                        Else
+                                            other.Close()
+                                        End If
                                     Next
                                 End Sub
         closer.Start()
         form.TextBox1.Text = _source
         form.TextBox2.Text = _target
+        Application.DoEvents()
+        Dim previous As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(New FormContext(form))
         form.btnUnzip.PerformClick()
-        If cancel Then form.btnUnzip.PerformClick()
+        If cancelFrom IsNot Nothing Then
+            form.TextBox1.Text = cancelFrom
+            form.btnUnzip.PerformClick()
+        End If
         Do While ended Is Nothing
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         Loop
         closer.Stop()
+        Threading.SynchronizationContext.SetSynchronizationContext(previous)
         Return ended
     End Function
+
+    ''' <summary>
+    ''' Mono's WinForms context posts the workers' events to the thread that first used WinForms,
+    ''' which need not be this test's; this hands them to the form's own thread, as in the program.
+    ''' </summary>
+    Private Class FormContext
+        Inherits Threading.SynchronizationContext
+        Private ReadOnly _form As Form
+        Public Sub New(ByVal form As Form)
+            _form = form
+        End Sub
+        Public Overrides Sub Post(ByVal d As Threading.SendOrPostCallback, ByVal state As Object)
+            _form.BeginInvoke(d, New Object() {state})
+        End Sub
+    End Class
 
     <Fact>
     Public Sub UnpackExtractsEveryArchiveAndMirrorsTheSubfolders()
@@ -52,7 +84,7 @@ Public Class UnpackRunTests
         Dim progress As New List(Of String)
         AddHandler form.bgUnpackMassive.ProgressChanged, Sub(s, e) progress.Add(e.ProgressPercentage & " " & e.UserState)
 
-        Dim ended As RunWorkerCompletedEventArgs = RunWithButton(form, False)
+        Dim ended As RunWorkerCompletedEventArgs = RunWithButton(form, Nothing)
 
         Assert.False(ended.Cancelled)
         Assert.Equal({Path.Combine(_source, "pack.zip"), Path.Combine(_source, "sub", "pack.rar")}, form.bgUnpackMassive.PackList.OrderBy(Function(p) p))
@@ -67,10 +99,27 @@ Public Class UnpackRunTests
     End Sub
 
     <Fact>
-    Public Sub ClickingAgainCancelsTheRun()
+    Public Sub ClickingAgainCancelsTheRunBeforeTheNextArchiveAndKeepsItsFolders()
+        ' The first archive's progress waits for the form, so the cancel lands before the .rar.
+        Dim elsewhere As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(elsewhere)
+        File.Copy(Path.Combine(_source, "pack.zip"), Path.Combine(elsewhere, "pack.zip"))
         Dim form As New Form1()
         form.Show()
-        Assert.True(RunWithButton(form, True).Cancelled)
+        Assert.True(RunWithButton(form, elsewhere, True).Cancelled)
+        Assert.False(File.Exists(Path.Combine(_target, "c.txt")), "the .rar after the cancel is not extracted")
+        Assert.False(File.Exists(Path.Combine(_source, "pack.zip")), "the run's own archives are deleted")
+        Assert.True(File.Exists(Path.Combine(elsewhere, "pack.zip")), "a folder typed during the run is not touched")
+        form.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AFailedRunOffersNoDeletion()
+        File.WriteAllText(Path.Combine(_source, "broken.zip"), "not a zip")
+        Dim form As New Form1()
+        form.Show()
+        Assert.NotNull(RunWithButton(form, Nothing, True).Error)
+        Assert.True(File.Exists(Path.Combine(_source, "pack.zip")))
         form.Close()
     End Sub
 
