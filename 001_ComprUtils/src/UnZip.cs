@@ -56,7 +56,7 @@ namespace ComprUtils
         {
             ZipFile zf = null;
             List<string> lstPack = new List<string>();
-            // The ZipFile is opened to list entries and is not closed here.
+            // The ZipFile is opened to list entries and closed once they are read.
             zf = new ZipFile(_zipFilename);
 
             foreach (ZipEntry z in zf)
@@ -71,6 +71,7 @@ namespace ComprUtils
                 lstPack.Add(z.Name);
 
             }
+            zf.Close();
             return lstPack;
         }
 

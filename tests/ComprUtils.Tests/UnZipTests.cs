@@ -12,6 +12,8 @@ namespace ComprUtils.Tests
             string target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
             var unzip = new UnZip { PackFilename = Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "data", "pack.zip"), TargetDir = target, WorkerReportsProgress = true };
             Assert.Equal(new List<string> { "a.txt", "docs/b.txt" }, unzip.GetListFromPack());
+            // Listing closes the archive again: no handle of it is left open to share it with.
+            File.Open(unzip.PackFilename, FileMode.Open, FileAccess.Read, FileShare.None).Dispose();
 
             // Called outside RunWorkerAsync, the worker raises ProgressChanged at once, in order.
             var progress = new List<int>();
