@@ -225,25 +225,20 @@ namespace ComprUtils
     };
 
     /// <summary>
-    /// This structure is used in RARReadHeaderEx.
+    /// This structure is used in RARReadHeaderEx. The DLL fills it in place: the names are inline
+    /// arrays of 1024 ANSI or 1024 two-byte wide characters, in the DLL's field order.
     /// </summary>
     public struct RARHeaderDataEx
     {
-        [MarshalAs(UnmanagedType.LPStr, SizeConst = 260)]
+        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 1024)]
+        public string ArcName;
+        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 1024)]
+        public ushort[] ArcNameW;
+        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 1024)]
         public string FileName;
-        [MarshalAs(UnmanagedType.LPStr, SizeConst = 1024)]
-        public string FileNameW;
-        [MarshalAs(UnmanagedType.LPStr)]
-        public string CmtBuf;
-        [MarshalAs(UnmanagedType.LPStr, SizeConst = 1024)]
-        public string Reserved;
+        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 1024)]
+        public ushort[] FileNameW;
 
-        /// <remarks/>
-        public uint CmtBufSize;
-        /// <remarks/>
-        public uint CmtSize;
-        /// <remarks/>
-        public uint CmtState;
         /// <remarks/>
         public uint Flags;
         /// <remarks/>
@@ -266,6 +261,16 @@ namespace ComprUtils
         public uint Method;
         /// <remarks/>
         public uint FileAttr;
+        [MarshalAs(UnmanagedType.LPStr)]
+        public string CmtBuf;
+        /// <remarks/>
+        public uint CmtBufSize;
+        /// <remarks/>
+        public uint CmtSize;
+        /// <remarks/>
+        public uint CmtState;
+        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 1024)]
+        public uint[] Reserved;
     };
 
     /// <summary>
@@ -441,12 +446,12 @@ namespace ComprUtils
 
             List<string> listFilesInPackage = new List<string>();
 
-            // The header is read before the status is tested, so the final pass adds whatever name
-            // the last failed read left in the struct, and the list gains one extra entry.
+            // Only a read that succeeded adds its name; the read that ends the loop adds none.
             while (iStatus == 0)
             {
                 iStatus = RARReadHeaderEx(iRAR, ref header);
-                listFilesInPackage.Add(header.FileName);
+                if (iStatus == 0)
+                    listFilesInPackage.Add(header.FileName);
 
                 Console.WriteLine(header.FileName);
                 // RAR_OP_TEST moves the DLL on to the next header; without a process call after
@@ -466,8 +471,8 @@ namespace ComprUtils
             // buffer carry over from the list pass.
             iRAR = RAROpenArchiveEx(ref archiveData);
 
-            // The delegate is held in a local for the whole loop so it stays reachable while the
-            // DLL calls back into it.
+            // The delegate is held in a local, and kept alive past the loop, so it stays reachable
+            // while the DLL calls back into it.
             RarCallbackProcDelegate delegatePt = new RarCallbackProcDelegate(RarCallbackProc);
             // The handle itself is passed as UserData so the callback can set a password on the
             // right archive.
@@ -481,6 +486,7 @@ namespace ComprUtils
                 // return an empty string silently.
                 ProcessError(iStatus2);
             }
+            GC.KeepAlive(delegatePt);
             // The loop ends on a nonzero read status, usually ERAR_END_ARCHIVE, which has no case
             // below and prints nothing.
             ProcessError(iStatus);
@@ -517,23 +523,28 @@ namespace ComprUtils
         /// </return>
         private static int RarCallbackProc(RarCallbackMessages msg, IntPtr UserData, IntPtr P1, int P2)
         {
-            // Zero is the default return, so volume change and password requests answer 0 unless a
-            // case sets 1.
+            // Zero is the default return, so only a volume that is missing (RAR_VOL_ASK) cancels.
             int iReturn = 0;
 
             switch (msg)
             {
                 case RarCallbackMessages.UCM_CHANGEVOLUME:
+                    if (P2 == (int)RarVol.RAR_VOL_NOTIFY)
+                        iReturn = 1;	// the next volume was found: continue
                     break;
                 case RarCallbackMessages.UCM_PROCESSDATA:
                     iReturn = 1;	// continue extraction
                     break;
                 case RarCallbackMessages.UCM_NEEDPASSWORD:
-                    // The password is fixed text and is sent through RARSetPassword on the handle
-                    // that arrived as UserData.
+                    // The password is fixed text; it goes into the DLL's buffer P1 (at most P2 bytes
+                    // with its ending zero) and through RARSetPassword on the handle in UserData.
                     string sPass = "<archive-password>";
                     IntPtr iRAR = UserData;
                     RARSetPassword(iRAR, sPass);
+                    byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
+                    Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
+                    Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);
+                    iReturn = 1;
                     break;
                 default:
                     iReturn = 1;
@@ -598,6 +609,12 @@ namespace ComprUtils
         /// </summary>
         private RARHeaderDataEx _uHeader = new RARHeaderDataEx();
         private RAROpenArchiveDataEx _uRAR = new RAROpenArchiveDataEx();
+
+        /// <summary>
+        /// The callback registered with the DLL; held here so it is not collected while the DLL
+        /// can still call it.
+        /// </summary>
+        private UnRarInterop.RarCallbackProcDelegate _delegatePt;
 
         public UnRar()
             : base()
@@ -668,7 +685,7 @@ namespace ComprUtils
         }
 
         /// <summary>
-        /// Extract the files in a directory. Overwrites existing files.
+        /// Extract the files in a directory. Skips files that are already there.
         /// </summary>
         public void ExtractPack()
         {
@@ -684,14 +701,13 @@ namespace ComprUtils
             while (iStatus == 0)
             {
                 iStatus = UnRarInterop.RARReadHeaderEx(lHandle, ref _uHeader);
-                // Existence is checked under the archive path, not the target directory, so the
-                // skip below depends on that path.
-                _currFile = Path.Combine(PackFilename, _uHeader.FileName);
+                // Existence is checked where the file would be extracted, in the target directory.
+                _currFile = Path.Combine(_targetDir, _uHeader.FileName);
 
-                UnRarInterop.RarCallbackProcDelegate delegatePt = new UnRarInterop.RarCallbackProcDelegate(RarCallbackProc);
+                _delegatePt = new UnRarInterop.RarCallbackProcDelegate(RarCallbackProc);
                 // The callback is registered again for each file with a fresh delegate; the handle
                 // travels as UserData for the password call.
-                UnRarInterop.RARSetCallback(lHandle, delegatePt, lHandle);
+                UnRarInterop.RARSetCallback(lHandle, _delegatePt, lHandle);
 
                 // A file already present at that path is skipped rather than extracted.
                 RarOperations tot = (File.Exists(_currFile) ? RarOperations.RAR_OP_SKIP : RarOperations.RAR_OP_EXTRACT);
@@ -723,6 +739,8 @@ namespace ComprUtils
             switch (msg)
             {
                 case RarCallbackMessages.UCM_CHANGEVOLUME:
+                    if (P2 == (int)RarVol.RAR_VOL_NOTIFY)
+                        iReturn = 1;	// the next volume was found: continue
                     break;
                 case RarCallbackMessages.UCM_PROCESSDATA:
                     iReturn = 1;	// continue extraction
@@ -732,9 +750,13 @@ namespace ComprUtils
                     // empty password.
                     string sPass = Microsoft.VisualBasic.Interaction.InputBox("Enter Password to decompress " + _uHeader.FileName,"RAR protected file","",500,300);
                     // The handle was registered as UserData, so the password goes to the archive
-                    // being extracted.
+                    // being extracted; it is also written to the DLL's buffer P1 of P2 bytes.
                     IntPtr iRAR = UserData;
                     UnRarInterop.RARSetPassword(iRAR, sPass);
+                    byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
+                    Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
+                    Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);
+                    iReturn = 1;
                     break;
                 default:
                     iReturn = 1;

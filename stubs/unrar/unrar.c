@@ -4,8 +4,8 @@
  * libunrar.so (which Mono loads for that name), holds only the functions that UnRarInterop's
  * callers use and hands the reading of RAR 4 and RAR 5 archives on to libarchive. libarchive does
  * not decrypt RAR: an encrypted entry asks for its password through the callback, then fails with
- * ERAR_BAD_DATA. The structs follow RarFilesExtract.cs field by field; Mono frees what their
- * string fields point to after each call, so FileName is handed back as a fresh copy.
+ * ERAR_BAD_DATA. The structs follow RarFilesExtract.cs field by field, wide characters taking
+ * two bytes as on Windows; the header's names are inline arrays that are filled in place.
  */
 #include <archive.h>
 #include <archive_entry.h>
@@ -40,13 +40,15 @@ struct RAROpenArchiveDataEx {
 };
 
 struct RARHeaderDataEx {
-    char *FileName;
-    char *FileNameW;
-    char *CmtBuf;
-    char *Reserved;
-    unsigned int CmtBufSize, CmtSize, CmtState, Flags;
-    unsigned int PackSize, PackSizeHigh, UnpSize, UnpSizeHigh;
+    char ArcName[1024];
+    uint16_t ArcNameW[1024];
+    char FileName[1024];
+    uint16_t FileNameW[1024];
+    unsigned int Flags, PackSize, PackSizeHigh, UnpSize, UnpSizeHigh;
     unsigned int HostOS, FileCRC, FileTime, UnpVer, Method, FileAttr;
+    char *CmtBuf;
+    unsigned int CmtBufSize, CmtSize, CmtState;
+    unsigned int Reserved[1024];
 };
 
 struct rar_handle {
@@ -97,7 +99,9 @@ int RARReadHeaderEx(struct rar_handle *h, struct RARHeaderDataEx *header)
         h->entry = NULL;
         return ERAR_BAD_ARCHIVE;
     }
-    header->FileName = strdup(archive_entry_pathname(h->entry)); /* the one field UnRar reads */
+    /* the one field UnRar reads */
+    strncpy(header->FileName, archive_entry_pathname(h->entry), sizeof header->FileName - 1);
+    header->FileName[sizeof header->FileName - 1] = '\0';
     return 0;
 }
 
