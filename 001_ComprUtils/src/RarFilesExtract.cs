@@ -431,11 +431,11 @@ namespace ComprUtils
             // List 
             archiveData.CmtBuf = String.Empty.PadLeft(16 * 1024, ' ');
             // Size in characters must match the padded buffer above: 16 * 1024 = 16384.
-            archiveData.CmtBufSize = (uint)(16 * 1024);
+            archiveData.CmtBufSize = 16 * 1024;
 
             // The header gets its own comment buffer of the same 16384 size.
             header.CmtBuf = String.Empty.PadLeft(16 * 1024, ' ');
-            header.CmtBufSize = (uint)(16 * 1024);
+            header.CmtBufSize = 16 * 1024;
 
             archiveData.OpenMode = RarOpenMode.RAR_OM_LIST;
             // Open in list mode first so the names can be read without writing anything.
@@ -539,8 +539,7 @@ namespace ComprUtils
                     // The password is fixed text; it goes into the DLL's buffer P1 (at most P2 bytes
                     // with its ending zero) and through RARSetPassword on the handle in UserData.
                     string sPass = "<archive-password>";
-                    IntPtr iRAR = UserData;
-                    RARSetPassword(iRAR, sPass);
+                    RARSetPassword(UserData, sPass);
                     byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
                     Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
                     Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);
@@ -623,11 +622,11 @@ namespace ComprUtils
             // 16384-character comment buffers for the archive and for each header, with sizes to
             // match.
             _uRAR.CmtBuf = String.Empty.PadLeft(16 * 1024, ' ');
-            _uRAR.CmtBufSize = (uint)(16 * 1024);
+            _uRAR.CmtBufSize = 16 * 1024;
             _uRAR.OpenMode = RarOpenMode.RAR_OM_LIST;
 
             _uHeader.CmtBuf = String.Empty.PadLeft(16 * 1024, ' ');
-            _uHeader.CmtBufSize = (uint)(16 * 1024);
+            _uHeader.CmtBufSize = 16 * 1024;
 
         }
 
@@ -710,12 +709,12 @@ namespace ComprUtils
                 UnRarInterop.RARSetCallback(lHandle, _delegatePt, lHandle);
 
                 // A file already present at that path is skipped rather than extracted.
-                RarOperations tot = (File.Exists(_currFile) ? RarOperations.RAR_OP_SKIP : RarOperations.RAR_OP_EXTRACT);
-                iStatus2 = UnRarInterop.RARProcessFile(lHandle, tot, _targetDir, null);
+                RarOperations operation = (File.Exists(_currFile) ? RarOperations.RAR_OP_SKIP : RarOperations.RAR_OP_EXTRACT);
+                iStatus2 = UnRarInterop.RARProcessFile(lHandle, operation, _targetDir, null);
 
                 // Progress is reported before the count rises, so the first file shows 0%; with 4
                 // listed names the files show 0, 25, 50 and 75, and the closing call sends 100.
-                ReportProgress( Math.Min(100, Convert.ToInt32((_iCount * 100) / lFiles.Count)), _uHeader.FileName );
+                ReportProgress( Math.Min(100, _iCount * 100 / lFiles.Count), _uHeader.FileName );
                 _iCount++;
             }
             ReportProgress(100);
@@ -751,8 +750,7 @@ namespace ComprUtils
                     string sPass = Microsoft.VisualBasic.Interaction.InputBox("Enter Password to decompress " + _uHeader.FileName,"RAR protected file","",500,300);
                     // The handle was registered as UserData, so the password goes to the archive
                     // being extracted; it is also written to the DLL's buffer P1 of P2 bytes.
-                    IntPtr iRAR = UserData;
-                    UnRarInterop.RARSetPassword(iRAR, sPass);
+                    UnRarInterop.RARSetPassword(UserData, sPass);
                     byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
                     Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
                     Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);

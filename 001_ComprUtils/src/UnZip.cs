@@ -54,10 +54,9 @@ namespace ComprUtils
         /// <returns></returns>
         public List<string> GetListFromPack()
         {
-            ZipFile zf = null;
             List<string> lstPack = new List<string>();
             // The ZipFile is opened to list entries and closed once they are read.
-            zf = new ZipFile(_zipFilename);
+            ZipFile zf = new ZipFile(_zipFilename);
 
             foreach (ZipEntry z in zf)
             {
@@ -103,7 +102,7 @@ namespace ComprUtils
         {
             // Percent is taken before the increment: with 4 files the reports are 0, 25, 50 and
             // 75, and ExtractPack sends 100 at the end.
-            int num = Convert.ToInt32(Math.Min(100, (int)(_iCount * 100) / _totalFilesInZip));
+            int num = Math.Min(100, _iCount * 100 / _totalFilesInZip);
             _iCount++;
             ReportProgress(num, e.Name);
         }
