@@ -74,9 +74,9 @@ Public Class Form1
     End Sub
 
     Private Sub adjustInterface()
-        Dim stel As Boolean = bgUnpackMassive.IsBusy
+        Dim busy As Boolean = bgUnpackMassive.IsBusy
 
-        If stel Then
+        If busy Then
 
             If _wc Is Nothing Then
                 _wc = New WaitCursor(Me)
@@ -89,20 +89,19 @@ Public Class Form1
                 _wc = Nothing
             End If
         End If
-        tsPB1.Visible = stel
-        tsPB2.Visible = stel
+        tsPB1.Visible = busy
+        tsPB2.Visible = busy
 
-        If Not stel Then
+        If Not busy Then
             tsSB1.Text = ""
         End If
 
-        btnUnzip.Text = IIf(Not stel, My.Resources.UnzipButton1_1, My.Resources.UnzipButton1_2)
+        btnUnzip.Text = IIf(Not busy, My.Resources.UnzipButton1_1, My.Resources.UnzipButton1_2)
 
     End Sub
 
 
     Private Sub bg_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgUnpackMassive.DoWork
-        Dim bgWorker As System.ComponentModel.BackgroundWorker = sender
         Dim m As MassiveUncompress = e.Argument
 
         m.FindAllInDir()
@@ -289,8 +288,7 @@ Public Class MassiveUncompress
                 n = _iUnzip * 100 / PackList.Count
 
                 ReportProgress(n, fi.FullName)
-                If Not _testMode Then
-                Else
+                If _testMode Then
                     System.Threading.Thread.Sleep(50)
                 End If
 
