@@ -540,9 +540,7 @@ namespace ComprUtils
                     // with its ending zero) and through RARSetPassword on the handle in UserData.
                     string sPass = "<archive-password>";
                     RARSetPassword(UserData, sPass);
-                    byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
-                    Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
-                    Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);
+                    WritePassword(P1, P2, sPass);
                     iReturn = 1;
                     break;
                 default:
@@ -550,6 +548,18 @@ namespace ComprUtils
                     break;
             }
             return iReturn;
+        }
+
+        /// <summary>
+        /// Writes a password into the buffer P1 that a UCM_NEEDPASSWORD callback receives: at most
+        /// P2 bytes in the current code page, its ending zero included.
+        /// </summary>
+        internal static void WritePassword(IntPtr P1, int P2, string password)
+        {
+            byte[] bPass = System.Text.Encoding.Default.GetBytes(password);
+            int length = Math.Min(bPass.Length, P2 - 1);
+            Marshal.Copy(bPass, 0, P1, length);
+            Marshal.WriteByte(P1, length, 0);
         }
 
         /// <summary>
@@ -751,9 +761,7 @@ namespace ComprUtils
                     // The handle was registered as UserData, so the password goes to the archive
                     // being extracted; it is also written to the DLL's buffer P1 of P2 bytes.
                     UnRarInterop.RARSetPassword(UserData, sPass);
-                    byte[] bPass = System.Text.Encoding.Default.GetBytes(sPass);
-                    Marshal.Copy(bPass, 0, P1, Math.Min(bPass.Length, P2 - 1));
-                    Marshal.WriteByte(P1, Math.Min(bPass.Length, P2 - 1), 0);
+                    UnRarInterop.WritePassword(P1, P2, sPass);
                     iReturn = 1;
                     break;
                 default:
